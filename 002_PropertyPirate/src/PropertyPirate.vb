@@ -20,9 +20,7 @@ Public Class PropertyPirate
         Try
             Dim lox As List(Of Object) = GET_SET_PropertyValue(name)
             If lox(0) = "error" Then Return Nothing
-            ' TryCast yields Nothing for any non-String property value, so Nothing here does not
-            ' always mean the property is missing.
-            Return TryCast(lox(2), String)
+            Return lox(2)?.ToString()
         Catch ex As Exception
             Return Nothing
         End Try
