@@ -46,8 +46,6 @@ Module SqlServerStandIn
                             Send(stream, LoginAck(database))
                         Case &H3 ' RPC
                             Send(stream, RunProcedure(message, database))
-                        Case &H6 ' ATTENTION
-                            Send(stream, Done(&HFD, &H20, 0))
                         Case Else
                             Exit Do
                     End Select
