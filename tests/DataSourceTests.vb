@@ -3,7 +3,9 @@ Imports PropertyPirate
 Imports TestThePirate
 Imports Xunit
 
-''' <summary>Runs against the SQL Server stand-in and the sample database, started as the README says.</summary>
+''' <summary>
+''' Runs against the SQL Server stand-in and the sample database, started as the README says.
+''' </summary>
 Public Class DataSourceTests
     Const Sample As String = "Server=127.0.0.1,1433;Database=PirateSample;User ID=pirate;Password=pirate"
 

@@ -2,7 +2,9 @@ Imports System.Windows.Forms
 Imports Xunit
 
 Public Class ProgramTests
-    ''' <summary>Starts the program as its users do, with mono under the X display, and waits for its window.</summary>
+    ''' <summary>
+    ''' Starts the program as its users do, with mono under the X display, and waits for its window.
+    ''' </summary>
     <Fact>
     Public Sub TheProgramOpensForm1()
         Using program = Process.Start("mono", """" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestThePirate.exe") & """")
