@@ -48,7 +48,7 @@ Public Class DataSourceTests
         Assert.Contains("NoSuchProcedure", failure.name)
         Dim record = Assert.Single(contactDetails.bindDataRows(dataSource.GetAllRows("NoSuchProcedure", Sample)))
         Assert.Null(record.LastName)
-        Assert.Null(record.PropertyPirateLogs)
+        Assert.Equal(" =:" & failure.name, record.PropertyPirateLogs)
     End Sub
 
     <Fact>

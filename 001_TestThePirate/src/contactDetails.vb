@@ -9,7 +9,7 @@ Public Class contactDetails
     Public Property PropertyPirateLogs As String
 
     ''' <summary>
-    ''' Builds one contact from a field list and skips DBNull and errored fields. Failures are
+    ''' Builds one contact from a field list, skips DBNull fields and logs errored ones. Failures are
     ''' appended to PropertyPirateLogs instead of thrown, so a partly filled record is still
     ''' returned.
     ''' </summary>
@@ -18,8 +18,7 @@ Public Class contactDetails
         Dim fcount As Integer = 0
         Try
             For Each rec In plist
-                ' And does not short-circuit, so rec.hasErrors is read even for DBNull fields.
-                If Not rec.pDataType = "DBNull" And Not rec.hasErrors Then
+                If Not rec.pDataType = "DBNull" Then
                     If newRecord.PropertyValueSET(rec.name, rec.propData) Then
                         fcount = fcount + 1
                     ElseIf rec.hasErrors Then

@@ -62,19 +62,19 @@ Public Class PropertyPirate
             retListObject.Add("error")
             retListObject.Add(name)
             retListObject.Add(ex.Message)
-            retListObject.Add(Err.GetType.ToString)
+            retListObject.Add(ex.GetType.ToString)
             Return retListObject
         End Try
         ' A value of Nothing always means a read. A property can't be set to Nothing this way, and
         ' PropertyValueSET(name, Nothing) returns True after only reading.
         If value Is Nothing Then 'getter 
             Try
-                t = myProps.GetType()
+                t = myProps.PropertyType
                 prop_type = myProps.GetValue(Me, Nothing)
                 retListObject.Add("success")
                 retListObject.Add(prop_final_name)
                 retListObject.Add(prop_type)
-                retListObject.Add(t.GetType.ToString)
+                retListObject.Add(t.ToString)
                 Return retListObject
             Catch ex As Exception
                 If retListObject.Count > 0 Then
@@ -84,28 +84,28 @@ Public Class PropertyPirate
                 retListObject.Add("error")
                 retListObject.Add(name)
                 retListObject.Add(ex.Message)
-                retListObject.Add(Err.GetType.ToString)
+                retListObject.Add(ex.GetType.ToString)
                 Return retListObject
             End Try
         Else ' setter
 
             Try
-                t = myProps.GetType()
+                t = myProps.PropertyType
                 objValTyPe = value.GetType
                 myProps.SetValue(Me, value)
                 retListObject.Add("success")
                 retListObject.Add(prop_final_name)
-                retListObject.Add("your object type: " & objValTyPe.GetType.ToString)
-                retListObject.Add("the poperty type:" & t.GetType.ToString)
+                retListObject.Add("your object type: " & objValTyPe.ToString)
+                retListObject.Add("the poperty type:" & t.ToString)
                 Return retListObject
             Catch ex As Exception
                 retListObject.Add("error")
                 retListObject.Add(prop_final_name)
                 retListObject.Add(name)
                 retListObject.Add(ex.Message)
-                retListObject.Add(Err.GetType.ToString)
-                retListObject.Add("your object type: " & objValTyPe.GetType.ToString)
-                retListObject.Add("the poperty type:" & t.GetType.ToString)
+                retListObject.Add(ex.GetType.ToString)
+                retListObject.Add("your object type: " & objValTyPe.ToString)
+                retListObject.Add("the poperty type:" & t.ToString)
                 Return retListObject
             End Try
 
