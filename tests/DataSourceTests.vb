@@ -43,10 +43,11 @@ Public Class DataSourceTests
 
     <Fact>
     Public Sub AFailureGivesOneListThatNamesTheException()
-        Dim failure = Assert.Single(Assert.Single(dataSource.GetAllRows("NoSuchProcedure", Sample)))
+        Dim failures = dataSource.GetAllRows("NoSuchProcedure", Sample)
+        Dim failure = Assert.Single(Assert.Single(failures))
         Assert.Equal(GetType(SqlException), failure.TypeCode)
         Assert.Contains("NoSuchProcedure", failure.name)
-        Dim record = Assert.Single(contactDetails.bindDataRows(dataSource.GetAllRows("NoSuchProcedure", Sample)))
+        Dim record = Assert.Single(contactDetails.bindDataRows(failures))
         Assert.Null(record.LastName)
         Assert.Equal(" =:" & failure.name, record.PropertyPirateLogs)
     End Sub
