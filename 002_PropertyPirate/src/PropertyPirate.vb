@@ -18,9 +18,9 @@ Public Class PropertyPirate
     End Function
     Public Function PropertyValueGET(ByVal name As String) As String
         Try
-            Dim lox As List(Of Object) = GET_SET_PropertyValue(name)
-            If lox(0) = "error" Then Return Nothing
-            Return lox(2)?.ToString()
+            Dim result As List(Of Object) = GET_SET_PropertyValue(name)
+            If result(0) = "error" Then Return Nothing
+            Return result(2)?.ToString()
         Catch ex As Exception
             Return Nothing
         End Try
@@ -33,9 +33,9 @@ Public Class PropertyPirate
     ''' </summary>
     Private Function GET_SET_PropertyValue(ByVal name As String, Optional ByVal value As Object = Nothing) As List(Of Object)
         Dim prop_final_name = "", t As Type = Nothing, myProps As PropertyInfo = Nothing
-        Dim prop_type As Object = Nothing
+        Dim prop_value As Object = Nothing
         Dim retListObject As New List(Of Object)
-        Dim objValTyPe As Type = Nothing
+        Dim valueType As Type = Nothing
         Try
             ' [GetType]() is the runtime type, so a derived class exposes its own public
             ' properties here. An exact-case match is tried first.
@@ -70,10 +70,10 @@ Public Class PropertyPirate
         If value Is Nothing Then 'getter 
             Try
                 t = myProps.PropertyType
-                prop_type = myProps.GetValue(Me, Nothing)
+                prop_value = myProps.GetValue(Me, Nothing)
                 retListObject.Add("success")
                 retListObject.Add(prop_final_name)
-                retListObject.Add(prop_type)
+                retListObject.Add(prop_value)
                 retListObject.Add(t.ToString)
                 Return retListObject
             Catch ex As Exception
@@ -91,11 +91,11 @@ Public Class PropertyPirate
 
             Try
                 t = myProps.PropertyType
-                objValTyPe = value.GetType
+                valueType = value.GetType
                 myProps.SetValue(Me, value)
                 retListObject.Add("success")
                 retListObject.Add(prop_final_name)
-                retListObject.Add("your object type: " & objValTyPe.ToString)
+                retListObject.Add("your object type: " & valueType.ToString)
                 retListObject.Add("the poperty type:" & t.ToString)
                 Return retListObject
             Catch ex As Exception
@@ -104,7 +104,7 @@ Public Class PropertyPirate
                 retListObject.Add(name)
                 retListObject.Add(ex.Message)
                 retListObject.Add(ex.GetType.ToString)
-                retListObject.Add("your object type: " & objValTyPe.ToString)
+                retListObject.Add("your object type: " & valueType.ToString)
                 retListObject.Add("the poperty type:" & t.ToString)
                 Return retListObject
             End Try
