@@ -113,17 +113,17 @@ Public Class PropertyPirate
 
     End Function
     Private Function findproperty(ByVal name As String, ByRef myProps As PropertyInfo) As String
-        Dim MyPropss() As PropertyInfo = [GetType]().GetProperties()
+        Dim MyProperties() As PropertyInfo = [GetType]().GetProperties()
         Dim findname As String = ""
         Try
-            If MyPropss.Length > 0 Then
+            If MyProperties.Length > 0 Then
 
-                For i = 0 To MyPropss.Length - 1
+                For i = 0 To MyProperties.Length - 1
                     ' The first property in GetProperties order whose name matches ignoring case
                     ' wins.
-                    If LCase(MyPropss(i).Name) = LCase(name) Then
-                        myProps = CType(MyPropss(i), PropertyInfo)
-                        findname = MyPropss(i).Name
+                    If LCase(MyProperties(i).Name) = LCase(name) Then
+                        myProps = MyProperties(i)
+                        findname = MyProperties(i).Name
                         Return findname
                     End If
                 Next
@@ -192,12 +192,12 @@ Public Class PropertyPirate
     ''' <returns>The names of the properties</returns>
     Public Function getAllProperties() As String()
         Try
-            Dim MyPropss() As PropertyInfo = [GetType]().GetProperties()
-            If MyPropss.Length > 0 Then
-                Dim retarr(MyPropss.Length - 1) As String
+            Dim MyProperties() As PropertyInfo = [GetType]().GetProperties()
+            If MyProperties.Length > 0 Then
+                Dim retarr(MyProperties.Length - 1) As String
 
-                For i = 0 To MyPropss.Length - 1
-                    retarr(i) = MyPropss(i).Name
+                For i = 0 To MyProperties.Length - 1
+                    retarr(i) = MyProperties(i).Name
                 Next
                 Return retarr
             End If
@@ -219,12 +219,12 @@ Public Class PropertyPirate
         Try
             ' If foreigner is Nothing, GetType throws and the result is the single "ERROR|..."
             ' entry.
-            Dim MyPropss() As PropertyInfo = foreigner.GetType().GetProperties()
-            If MyPropss.Length > 0 Then
-                Dim retarr(MyPropss.Length - 1) As String
+            Dim MyProperties() As PropertyInfo = foreigner.GetType().GetProperties()
+            If MyProperties.Length > 0 Then
+                Dim retarr(MyProperties.Length - 1) As String
 
-                For i = 0 To MyPropss.Length - 1
-                    retarr(i) = MyPropss(i).Name
+                For i = 0 To MyProperties.Length - 1
+                    retarr(i) = MyProperties(i).Name
                 Next
                 Return retarr
             End If
@@ -238,12 +238,12 @@ Public Class PropertyPirate
     Public Function GeneratePropertyCode(Of T)(ByVal obj As T) As String
         Dim classProperties() As String = Nothing
         Try
-            Dim MyPropss() As PropertyInfo = obj.GetType().GetProperties()
-            If MyPropss.Length > 0 Then
-                ReDim classProperties(MyPropss.Length - 1)
-                For i = 0 To MyPropss.Length - 1
+            Dim MyProperties() As PropertyInfo = obj.GetType().GetProperties()
+            If MyProperties.Length > 0 Then
+                ReDim classProperties(MyProperties.Length - 1)
+                For i = 0 To MyProperties.Length - 1
                     ' The full type name is used, and CodeGenerator strips the "System." prefix.
-                    classProperties(i) = MyPropss(i).Name & "|" & MyPropss(i).PropertyType.ToString()
+                    classProperties(i) = MyProperties(i).Name & "|" & MyProperties(i).PropertyType.ToString()
                 Next
             Else
                 ReDim classProperties(0)
