@@ -145,17 +145,17 @@ Public Class PropertyPirate
     ''' is then reported inline and counted in errorcount, and the loop continues.
     ''' </summary>
     Private Function CodeGenerator(ByRef pString() As String) As String
-        Dim tr As New Text.StringBuilder
+        Dim code As New Text.StringBuilder
         Dim propname As String = ""
         Dim proptype As String = ""
         Dim crlf = Environment.NewLine
         Dim errorcount = 0
         Dim propertycount = 0
-        tr.AppendFormat("'' Auto-generated code by PropertyPirate(2014)  {0}", vbCrLf, "", "")
+        code.AppendFormat("'' Auto-generated code by PropertyPirate(2014)  {0}", vbCrLf, "", "")
         ' This count includes entries that later fail. The closing line reports propertycount -
         ' errorcount instead. For example, 5 entries with 1 bad gives "created: 4", "Errors
         ' encountered :1".
-        tr.AppendFormat("'' Found  {1}  properties. {0}", vbCrLf, pString.Length, "")
+        code.AppendFormat("'' Found  {1}  properties. {0}", vbCrLf, pString.Length, "")
         For i = 0 To pString.Length - 1
             Try
 
@@ -163,28 +163,28 @@ Public Class PropertyPirate
                 ' Only the exact-case prefix "System." is removed. For example, "Age|System.Int32"
                 ' yields "Private _Age As Int32" and "Public Property Age As Int32".
                 proptype = pString(i).Split("|")(1).Replace("System.", "")
-                tr.AppendFormat("{2}{3}'||-----{3}{0}{3}------||" & vbCrLf, propname.ToUpper, proptype, crlf, "", vbTab)
-                tr.AppendFormat("Private _{0} As {1}" & vbCrLf, propname, proptype, crlf, vbTab)
-                tr.AppendFormat("Public Property {0} As {1}{2}", propname, proptype, crlf, "", vbTab)
-                tr.AppendFormat("{3}Get{2}", propname, proptype, crlf, vbTab)
-                tr.AppendFormat("{3}Return _{0}{2}", propname, proptype, crlf, vbTab)
-                tr.AppendFormat("{3}End Get{2}", propname, proptype, crlf, vbTab)
-                tr.AppendFormat("{3}Set(ByVal value As {1}){2}", propname, proptype, crlf, vbTab)
-                tr.AppendFormat("{3}_{0}=value{2}", propname, proptype, crlf, vbTab)
-                tr.AppendFormat("{3}End Set{2}" & vbCrLf, propname, proptype, crlf, vbTab)
-                tr.AppendFormat("End Property{2}" & vbCrLf, propname, proptype, crlf, vbTab)
-                tr.AppendFormat("{2}" & vbCrLf, propname, proptype, crlf, "", vbTab)
+                code.AppendFormat("{2}{3}'||-----{3}{0}{3}------||" & vbCrLf, propname.ToUpper, proptype, crlf, "", vbTab)
+                code.AppendFormat("Private _{0} As {1}" & vbCrLf, propname, proptype, crlf, vbTab)
+                code.AppendFormat("Public Property {0} As {1}{2}", propname, proptype, crlf, "", vbTab)
+                code.AppendFormat("{3}Get{2}", propname, proptype, crlf, vbTab)
+                code.AppendFormat("{3}Return _{0}{2}", propname, proptype, crlf, vbTab)
+                code.AppendFormat("{3}End Get{2}", propname, proptype, crlf, vbTab)
+                code.AppendFormat("{3}Set(ByVal value As {1}){2}", propname, proptype, crlf, vbTab)
+                code.AppendFormat("{3}_{0}=value{2}", propname, proptype, crlf, vbTab)
+                code.AppendFormat("{3}End Set{2}" & vbCrLf, propname, proptype, crlf, vbTab)
+                code.AppendFormat("End Property{2}" & vbCrLf, propname, proptype, crlf, vbTab)
+                code.AppendFormat("{2}" & vbCrLf, propname, proptype, crlf, "", vbTab)
             Catch ex As Exception
                 errorcount += 1
-                tr.Append("''ERROR: property : " & propname & vbCrLf & _
+                code.Append("''ERROR: property : " & propname & vbCrLf & _
                           "''could not be generated because:" & vbCrLf & "''" & _
                           ex.Message & vbCrLf & vbCrLf & vbCrLf)
             End Try
             propertycount += 1
         Next
-        tr.AppendFormat("'||-----created: {1} properties.{0}" & _
+        code.AppendFormat("'||-----created: {1} properties.{0}" & _
                         "'||----- Errors encountered :{2} {0}", vbCrLf, propertycount - errorcount, errorcount, vbTab)
-        Return tr.ToString
+        Return code.ToString
     End Function
     ''' <summary>
     ''' Gets all the properties of the object currently in function.  
