@@ -10,9 +10,7 @@ Public Class Form1
 
         ListBox1.DataSource = propertyList
 
-        Dim box = pirate.GeneratePropertyCode(Of Form)(Me)
-
-        TextBox1.Text = box
+        TextBox1.Text = pirate.GeneratePropertyCode(Of Form)(Me)
 
     End Sub
 

@@ -22,7 +22,7 @@ Public Class contactDetails
                     If newRecord.PropertyValueSET(rec.name, rec.propData) Then
                         fcount = fcount + 1
                     ElseIf rec.hasErrors Then
-                        newRecord.PropertyPirateLogs &= " =:" & CType(rec.ErrorType, Exception).Message
+                        newRecord.PropertyPirateLogs &= " =:" & rec.ErrorType.Message
                     End If
                 End If
             Next

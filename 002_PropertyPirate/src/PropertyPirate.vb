@@ -269,7 +269,7 @@ Public Class PropertyPirate
                 For i = 0 To classProperties.Length - 1
                     ' Keys(i) and Values(i) share an index, so the names come out in sorted key
                     ' order. Each type is the runtime type of the stored value.
-                    classProperties(i) = obj.Keys(i).ToString & "|" & obj.Values(i).GetType.ToString
+                    classProperties(i) = obj.Keys(i) & "|" & obj.Values(i).GetType.ToString
                 Next
 
                 Return CodeGenerator(classProperties)
