@@ -332,17 +332,13 @@ Public Class dataSource
                 Dim rowsCount = dt.Rows.Count - 1
                 If Not (dt.Rows.Count >= 0 And dt.Columns.Count >= 0) Then Return returns.ToArray
                 For r = 0 To rowsCount
-                    Dim rowcounter As Integer = 0
                     ReDim properties(cols)
                     For c = 0 To cols
                         If IncludeData = False Then
-                            ' rowcounter always equals c here.
-                            properties(rowcounter) = New propertyInfoItem(dt.Columns(rowcounter).ColumnName, dt.Columns(rowcounter).DataType, Nothing)
+                            properties(c) = New propertyInfoItem(dt.Columns(c).ColumnName, dt.Columns(c).DataType, Nothing)
                         Else
-                            properties(rowcounter) = New propertyInfoItem(dt.Columns(rowcounter).ColumnName, dt.Columns(rowcounter).DataType, dt.Rows(r)(rowcounter))
+                            properties(c) = New propertyInfoItem(dt.Columns(c).ColumnName, dt.Columns(c).DataType, dt.Rows(r)(c))
                         End If
-
-                        rowcounter += 1
                     Next
                     returns.Add(New PropertyInfoList(properties))
                     ' The limit is checked after the row is added, so at least one row is returned
